@@ -256,7 +256,7 @@ Public Class TerminalService
         Dim ef As New PortSettings
         Dim serverAddr As String = TextResources.GetEmptyString()
 
-        IIf(type = TextResources.GetOpenRS232(), serverAddr = TextResources.GetEmptyString(), serverAddr = port)
+        serverAddr = IIf(type = TextResources.GetOpenRS232(), TextResources.GetEmptyString(), port)
         ef.strSerialPort = port
         ef.strServerAddr = serverAddr
         ' The TCP port is always 41200, whatever the arguments are.
@@ -862,8 +862,8 @@ Public Class TerminalService
         ltranParams.ReqTag = RequestTags.msgREQ_PrintReport
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
-        ltranParams.reqMem.StartDate = Start_Date.ToString(TextResources.getOKCPrTranFormat())
-        ltranParams.reqMem.EndDate = End_Date.ToString(TextResources.getOKCPrTranFormat())
+        ltranParams.reqMem.StartDate = Convert.ToDateTime(Start_Date).ToString(TextResources.getOKCPrTranFormat())
+        ltranParams.reqMem.EndDate = Convert.ToDateTime(End_Date).ToString(TextResources.getOKCPrTranFormat())
         ltranParams.reqMem.StartTime = TextResources.getStartTime()
         ltranParams.reqMem.EndTime = TextResources.getEndTime()
 
@@ -929,8 +929,8 @@ Public Class TerminalService
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
 
-        ltranParams.reqMem.StartDate = StartDate.ToString(TextResources.getOKCPrTranFormat())
-        ltranParams.reqMem.EndDate = EndDate.ToString(TextResources.getOKCPrTranFormat())
+        ltranParams.reqMem.StartDate = Convert.ToDateTime(StartDate).ToString(TextResources.getOKCPrTranFormat())
+        ltranParams.reqMem.EndDate = Convert.ToDateTime(EndDate).ToString(TextResources.getOKCPrTranFormat())
 
 
         ltranParams.reqMem.ReportType = String.Format(TextResources.GetSetElectronicJournalToOptions(), 4194561)
@@ -1100,15 +1100,23 @@ Public Class TerminalService
         Return bozstr
     End Function
     Public Overrides Function SetDepartmentList(ByVal v As [String]) As String
-        TranPrms.ReqTag = RequestTags.msgREQ_SetDepList
-        TranPrms.reqMem = New MessageData
-        TranPrms.rspMem = New MessageData
-
-
         Dim u8BelgeNo As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
-
-        Dim r As Integer = TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
-
+        Dim r As Integer
+        ' Rows as LoadDepartments returns them: kdvid, kdvorani, isim, limit and yemek, each row
+        ' ended by the product separator. The piece after the last separator is not a row.
+        Dim rows As String() = v.Split(New String() {TextResources.GetUrunSeperator()}, StringSplitOptions.None)
+        For i As Integer = 0 To rows.Length - 2
+            Dim tmp As String() = rows(i).Split(New String() {TextResources.getVatSeperator()}, StringSplitOptions.None)
+            TranPrms.ReqTag = RequestTags.msgREQ_SetDepList
+            TranPrms.reqMem = New MessageData
+            TranPrms.rspMem = New MessageData
+            TranPrms.reqMem.DepartmentId = i + 1
+            TranPrms.reqMem.VatGroup = tmp(0)
+            Dim msg As Byte() = u8BelgeNo.GetBytes(tmp(2))
+            TranPrms.reqMem.ItemName = PosState.byte2string(msg, msg.Length)
+            TranPrms.reqMem.DepLimitAmount = tmp(3)
+            r = TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
+        Next
         Return r
 
     End Function

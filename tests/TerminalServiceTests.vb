@@ -139,4 +139,27 @@ Public Class TerminalServiceTests
         Assert.Equal("0", terminal.ResetDevice(""))
         Assert.Equal(CStr(RegisterError.NotConnected), terminal.GetMealAppList())
     End Sub
+
+    <Fact>
+    Public Sub ConnectOverTcpIpPassesTheServerAddress()
+        Assert.Equal("0", terminal.ConnectTerminal("TCPIP", "127.0.0.1", "", "", ""))
+        Assert.Equal(TextResources.GetErrorReportText() & CStr(RegisterError.BadPortSettings), terminal.ConnectTerminal("TCPIP", "", "", "", ""))
+    End Sub
+
+    <Fact>
+    Public Sub DateRangeReportsCoverTodaysReceipt()
+        CloseASale("3.00")
+        Dim today As String = DateTime.Today.ToString("yyyy-MM-dd")
+        Assert.Equal("0", terminal.PrintDateRangeReport(today, today, ""))
+        Assert.Equal("0", terminal.PrintDateRangeTotal(today, today))
+        Assert.Contains("Z 1  RECEIPT 1 ", printed.ToString())
+        Assert.Contains("RECEIPTS 1  TOTAL 3.00", printed.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub DepartmentsSetFromTheListAreLoadedBack()
+        Assert.Equal("0", terminal.SetDepartmentList("1|1|FOOD|5000|False~2|10|DRINK|2000|False~"))
+        Assert.Equal("1|1|FOOD|10000|False~1|10|DRINK|10000|False~", terminal.LoadDepartments())
+        Assert.Equal(CStr(RegisterError.BadDepartment), terminal.SetDepartmentList("9|5|CAKE|100|False~"))
+    End Sub
 End Class
