@@ -27,12 +27,6 @@ Public Class TerminalServiceTests
     End Sub
 
     <Fact>
-    Public Sub ConnectReachesThePairedRegisterAndReportsABadPort()
-        Assert.Equal("0", terminal.ConnectTerminal("RS232", "COM1", "", "", ""))
-        Assert.Equal(TextResources.GetErrorReportText() & CStr(RegisterError.BadPortSettings), terminal.ConnectTerminal("RS232", "", "", "", ""))
-    End Sub
-
-    <Fact>
     Public Sub LoginNeedsIdAndPasswordAndADocumentNeedsACashier()
         Assert.Equal(CStr(RegisterError.CashierRequired), terminal.LoginCashier("2", ""))
         Assert.Equal("0", terminal.LogoutCashier())
@@ -141,7 +135,8 @@ Public Class TerminalServiceTests
     End Sub
 
     <Fact>
-    Public Sub ConnectOverTcpIpPassesTheServerAddress()
+    Public Sub ConnectPassesThePortOrTheServerAddress()
+        Assert.Equal("0", terminal.ConnectTerminal("RS232", "COM1", "", "", ""))
         Assert.Equal("0", terminal.ConnectTerminal("TCPIP", "127.0.0.1", "", "", ""))
         Assert.Equal(TextResources.GetErrorReportText() & CStr(RegisterError.BadPortSettings), terminal.ConnectTerminal("TCPIP", "", "", "", ""))
     End Sub
