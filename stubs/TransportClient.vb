@@ -8,12 +8,10 @@ Public NotInheritable Class TransportClient
 
     ''' <summary>0 when RS232 names a port, or TCPIP names a server address and port.</summary>
     Public Shared Function Initialize(ByVal kind As ConnectionKind, ByVal settings As PortSettings) As Integer
-        If kind = ConnectionKind.RS232 Then
-            connected = Not String.IsNullOrEmpty(settings.strSerialPort)
-        Else
-            connected = Not String.IsNullOrEmpty(settings.strServerAddr) AndAlso settings.iServerPort > 0
-        End If
-        Return If(connected, RegisterError.None, RegisterError.BadPortSettings)
+        Dim good As Boolean = If(kind = ConnectionKind.RS232, Not String.IsNullOrEmpty(settings.strSerialPort),
+                                 Not String.IsNullOrEmpty(settings.strServerAddr) AndAlso settings.iServerPort > 0)
+        If good Then connected = True
+        Return If(good, RegisterError.None, RegisterError.BadPortSettings)
     End Function
 
     Public Shared Function IsConnected() As Boolean
