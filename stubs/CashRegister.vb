@@ -229,15 +229,12 @@ Public Class CashRegister
                 Dim z1, z2, r1, r2 As Integer
                 If Not Integer.TryParse(req.StartZNo, z1) OrElse Not Integer.TryParse(req.EndZNo, z2) Then Return RegisterError.BadReportRange
                 Dim chosen = journal.Where(Function(e) e.ZNo >= z1 AndAlso e.ZNo <= z2)
-                If req.ReportType = "4194565" Then
-                    PrintTotals("TOTALS Z " & z1 & ".." & z2, chosen)
-                    Return RegisterError.None
-                End If
                 If Not String.IsNullOrEmpty(req.StartRNo) Then
                     If Not Integer.TryParse(req.StartRNo, r1) OrElse Not Integer.TryParse(req.EndRNo, r2) Then Return RegisterError.BadReportRange
                     chosen = chosen.Where(Function(e) e.ReceiptNo >= r1 AndAlso e.ReceiptNo <= r2)
                 End If
-                PrintCopy("JOURNAL COPY Z " & z1 & ".." & z2, chosen)
+                Dim title As String = "Z " & z1 & ".." & z2
+                If req.ReportType = "3342338" Then PrintCopy("JOURNAL COPY " & title, chosen) Else PrintTotals("TOTALS " & title, chosen)
             Case Else
                 Return RegisterError.UnknownReport
         End Select
