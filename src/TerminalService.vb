@@ -97,7 +97,7 @@ Public Class TerminalService
         ltranParams.reqMem.DispatchNote = dispatchNote
         ltranParams.reqMem.IsTakeComm = isTakeComm
 
-        TranPrms.reqMem.ProcessType = TextResources.GetDefaultFlag()
+        ltranParams.reqMem.ProcessType = TextResources.GetDefaultFlag()
 
         Dim u8BelgeNo As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
 
@@ -308,8 +308,8 @@ Public Class TerminalService
                 ltranParams2.rspMem = New MessageData
                 lresult = TransportClient.MasterProcessReq(ltranParams2.ReqTag, ltranParams2.reqMem, ltranParams2.rspMem)
 
-                If lresult = TextResources.GetOkcOK() Then
-                    Return TextResources.GetAnswer()
+                If lresult <> TextResources.GetOkcOK() Then
+                    Return lresult
                 End If
 
 
@@ -332,7 +332,7 @@ Public Class TerminalService
             g_Thread.Name = TextResources.GetCancelThread()
             g_Thread.Start()
 
-            Return lresult
+            Return TextResources.GetAnswer()
         End If
         ' The OK-echo path and any unrecognized echo result both return GetAnswer. The return
         ' value alone therefore does not show whether a heartbeat thread is running.
@@ -540,7 +540,7 @@ Public Class TerminalService
         Dim checkText As String
         Dim lresult As Integer
 
-        For i As Integer = 0 To urunlistesi.Length - 1
+        For i As Integer = 0 To BatchItemsCount - 1
             BatchDetails = BatchDetails & TextResources.getSeperatorBatchStarts()
             BatchDetails = BatchDetails & TextResources.GetOkcOK()
             BatchDetails = BatchDetails & TextResources.getSeperatorBatchFields()
@@ -906,7 +906,7 @@ Public Class TerminalService
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
         ltranParams.reqMem.StartZNo = StartZNum.PadLeft(4, "0")
-        ltranParams.reqMem.EndZNo = StartZNum.PadLeft(4, "0")
+        ltranParams.reqMem.EndZNo = EndZNum.PadLeft(4, "0")
         ' Receipt numbers are padded to 6 digits, for example "42" becomes "000042".
         ltranParams.reqMem.StartRNo = StartRecNum.PadLeft(6, "0")
         ltranParams.reqMem.EndRNo = StartRecNum.PadLeft(6, "0")
@@ -974,8 +974,8 @@ Public Class TerminalService
 
     End Function
     ''' <summary>
-    ''' Sends the payment and then always closes the document. The payment result is discarded, and
-    ''' only the close result reaches the caller.
+    ''' Sends the payment and then closes the document. A failed payment is returned and the document
+    ''' stays open; otherwise the close result reaches the caller.
     ''' </summary>
     Public Overrides Function PayWithCard(ByVal PaymentType As [String], ByVal Param2 As [String], ByVal Param3 As [String], ByVal Amount As [String], ByVal Param5 As [String], ByVal Param6 As [String], ByVal Param7 As [String], ByVal Param8 As [String]) As String
         Dim ltranParams As RequestEnvelope = Nothing
@@ -989,6 +989,7 @@ Public Class TerminalService
         ltranParams.reqMem.PaymentType = PaymentType
 
         Dim lresult As Integer = TransportClient.MasterProcessReq(ltranParams.ReqTag, ltranParams.reqMem, ltranParams.rspMem)
+        If lresult <> TextResources.GetAnswer() Then Return lresult
 
         Dim ltranParams2 As RequestEnvelope = Nothing
         ltranParams2.ReqTag = RequestTags.msgREQ_CloseDocument

@@ -67,6 +67,7 @@ Public Class CashRegister
                 Return If(paired, 1, 0)
             Case RequestTags.msgREQ_GMP3Pair
                 paired = True
+                Return 1
             Case RequestTags.msgREQ_Ping, RequestTags.msgREQ_HeartBeat, RequestTags.msgREQ_GetBankList, RequestTags.msgREQ_GetMealAppList
             Case RequestTags.msgREQ_CashierLogin
                 If String.IsNullOrEmpty(req.CashierId) OrElse String.IsNullOrEmpty(req.CashierPwd) Then Return RegisterError.CashierRequired

@@ -50,12 +50,14 @@ Public Class TerminalServiceTests
     Public Sub SellsAnItemAndABasketAndSendsTheBasketOnce()
         Assert.Equal(CStr(RegisterError.NoOpenDocument), terminal.SendBatchTransaction("Bread", "", "1", "1", "12.50", "0", "", "", ""))
         terminal.OpenDocument()
+        Assert.Equal(CStr(RegisterError.BadBatchRecord), terminal.SendProductBatch())
         Assert.Equal("0", terminal.SendBatchTransaction("Bread", "", "1", "1", "12.50", "0", "", "", ""))
         terminal.AddProductItem("Milk", "", "2", "1", "3.00", "0", "", "")
         terminal.AddProductItem("Water", "", "1", "2", "4.25", "0", "", "")
         Assert.Equal("0", terminal.SendProductBatch())
         terminal.AddProductItem("Salt", "", "1", "1", "1.00", "0", "", "")
         Assert.Equal("0", terminal.SendProductBatch())
+        Assert.Equal(CStr(RegisterError.BadBatchRecord), terminal.SendProductBatch())
         Assert.Contains("2. Milk  2 x 3.00  DEP 1  6.00", printed.ToString())
         Assert.Equal(CStr(RegisterError.PaymentRemaining), terminal.PayWithCard("CARD", "", "", "23.74", "", "", "", ""))
         Assert.Equal("0", terminal.PayWithCard("CARD", "", "", "0.01", "", "", "", ""))
@@ -120,6 +122,10 @@ Public Class TerminalServiceTests
         Dim journal As String = printed.ToString()
         Assert.Equal(3, Text.RegularExpressions.Regex.Matches(journal, "Z 1  RECEIPT 1 ").Count)
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(journal, "RECEIPTS 1  TOTAL 3.00").Count)
+        terminal.PrintZReport()
+        CloseASale("4.00")
+        Assert.Equal("0", terminal.PrintReceiptRange("1", "1", "2"))
+        Assert.Contains("Z 2  RECEIPT 1 ", printed.ToString())
     End Sub
 
     <Fact>
