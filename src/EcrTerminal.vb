@@ -94,7 +94,7 @@ Partial Public Class EcrTerminal
         env.reqMem.IsLaterOn = islater
         env.reqMem.DispatchNote = desenot
         env.reqMem.IsTakeComm = isotset
-        TranPrms.reqMem.ProcessType = EcrTexts.afr()
+        env.reqMem.ProcessType = EcrTexts.afr()
         Dim utf8 As Encoding = New UTF8Encoding()
 
         EcrState.sonuc = EcrNative.ck(env.ReqTag, env.reqMem, env.rspMem)
@@ -234,9 +234,9 @@ Partial Public Class EcrTerminal
         ' The commission rate is sent in hundredths, so "1.75" becomes "175".
         env.reqMem.Commision = CStr(CDbl(komisyonorani) * 100)
         ' tarih
-        TranPrms.reqMem.TranDate = Convert.ToDateTime(vade).ToString(EcrTexts.afx())
+        env.reqMem.TranDate = Convert.ToDateTime(vade).ToString(EcrTexts.afx())
         ' saat
-        TranPrms.reqMem.TranTime = EcrTexts.afy()
+        env.reqMem.TranTime = EcrTexts.afy()
 
         EcrState.sonuc = EcrNative.ck(env.ReqTag, env.reqMem, env.rspMem)
 
@@ -317,9 +317,9 @@ Partial Public Class EcrTerminal
             env.rspMem = Nothing
             EcrState.sonuc = EcrNative.ck(env.ReqTag, env.reqMem, env.rspMem)
 
-            ' After pairing, a result other than mr() starts the heartbeat and is returned. A
-            ' result of mr() returns "0" and starts no heartbeat.
-            If EcrState.sonuc <> EcrTexts.mr() Then
+            ' After pairing, a result of mr() starts the heartbeat and returns "0". Any other
+            ' result is returned and starts no heartbeat.
+            If EcrState.sonuc = EcrTexts.mr() Then
                 g_cancleToken = New CancellationTokenSource()
                 Dim mmm As CancellationToken = g_cancleToken.Token
                 mmm.Register(Sub() Console.WriteLine(EcrTexts.ahr()))
@@ -327,9 +327,9 @@ Partial Public Class EcrTerminal
                 g_Thread.IsBackground = True
                 g_Thread.Name = EcrTexts.aga()
                 g_Thread.Start()
-                Return EcrState.sonuc
+                Return 0
             End If
-            Return 0
+            Return EcrState.sonuc
         End If
 
         Return 0
@@ -515,8 +515,8 @@ Partial Public Class EcrTerminal
         ' The item count sent is capped at 100, so 150 queued rows report 100.
         adet = If(urunlistesisatir > 100, 100, urunlistesisatir)
         Dim bastar As String
-        ' The loop walks every slot of urunlistesi, independent of adet.
-        Dim KK As Integer = urunlistesi.Length - 1
+        ' The loop walks the adet counted rows.
+        Dim KK As Integer = adet - 1
         For i As Integer = 0 To KK
             batchData &= EcrTexts.age()
             batchData &= EcrTexts.mr()
