@@ -90,16 +90,11 @@ Public Class TerminalService
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
 
-        Dim isLaterOn As String = TextResources.GetDefaultFlag()
-        Dim dispatchNote As String = TextResources.GetDefaultFlag()
-        Dim isTakeComm As String = TextResources.GetDefaultFlag()
-        ltranParams.reqMem.IsLaterOn = isLaterOn
-        ltranParams.reqMem.DispatchNote = dispatchNote
-        ltranParams.reqMem.IsTakeComm = isTakeComm
+        ltranParams.reqMem.IsLaterOn = TextResources.GetDefaultFlag()
+        ltranParams.reqMem.DispatchNote = TextResources.GetDefaultFlag()
+        ltranParams.reqMem.IsTakeComm = TextResources.GetDefaultFlag()
 
         ltranParams.reqMem.ProcessType = TextResources.GetDefaultFlag()
-
-        Dim u8BelgeNo As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
 
         ' ZNum and ReceiptNum from the response are cached in PosState. GetLastZNum and
         ' GetLastFisNum read them from there without contacting the device.
@@ -250,17 +245,14 @@ Public Class TerminalService
     ''' heartbeat thread, and on a GetAnswer echo it offers to pair the device.
     ''' </summary>
     Public Overrides Function ConnectTerminal(ByVal type As [String], ByVal port As [String], ByVal baud As [String], ByVal serverip As [String], ByVal serverport As [String]) As String
-        Dim currentDate As String = DateTime.Now.ToShortDateString()
         Dim result As Integer = -1
 
         Dim ef As New PortSettings
-        Dim serverAddr As String = TextResources.GetEmptyString()
-
-        serverAddr = IIf(type = TextResources.GetOpenRS232(), TextResources.GetEmptyString(), port)
+        Dim serverAddr As String = IIf(type = TextResources.GetOpenRS232(), TextResources.GetEmptyString(), port)
         ef.strSerialPort = port
         ef.strServerAddr = serverAddr
         ' The TCP port is always 41200, whatever the arguments are.
-        ef.iServerPort = Convert.ToInt32(41200)
+        ef.iServerPort = 41200
 
         If type = TextResources.GetOpenRS232() Then
             result = TransportClient.Initialize(ConnectionKind.RS232, ef)
@@ -373,8 +365,7 @@ Public Class TerminalService
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
 
-        Dim ProcessType = TextResources.GetSuccessfulTran()
-        ltranParams.reqMem.ProcessType = ProcessType
+        ltranParams.reqMem.ProcessType = TextResources.GetSuccessfulTran()
         ltranParams.reqMem.TranId = TextResources.GetOkcOK()
         ' ItemName is copied from the shared TranPrms request, not from any argument.
         ltranParams.reqMem.ItemName = TranPrms.reqMem.ItemName
@@ -393,8 +384,7 @@ Public Class TerminalService
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
 
-        Dim ProcessType = TextResources.GetFinishActiveDocumentSuccessful()
-        ltranParams.reqMem.ProcessType = ProcessType
+        ltranParams.reqMem.ProcessType = TextResources.GetFinishActiveDocumentSuccessful()
         ltranParams.reqMem.TranId = TextResources.GetOkcOK()
         ltranParams.reqMem.ItemName = TranPrms.reqMem.ItemName
         Dim lresult As Integer = TransportClient.MasterProcessReq(ltranParams.ReqTag, ltranParams.reqMem, ltranParams.rspMem)
@@ -494,8 +484,6 @@ Public Class TerminalService
         TranPrms.reqMem.BatchItemsCount = BatchItemsCount.ToString
         TranPrms.reqMem.BatchItemsDetail = BatchDetails
 
-        Dim checkText As String = TextResources.GetEmptyString()
-        checkText = String.Format(TextResources.getBatchCheckText(), BatchDetails.Length)
         Dim lresult As Integer = TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
         PosState.zno = CInt(TranPrms.rspMem.ZNum)
         PosState.fisno = CInt(TranPrms.rspMem.ReceiptNum)
@@ -537,7 +525,6 @@ Public Class TerminalService
         ' The count field sent to the device is capped at 100. For example, 250 added lines report
         ' 100 and 40 lines report 40.
         Dim BatchItemsCount = If((urunlistesisatir > 100), 100, urunlistesisatir)
-        Dim checkText As String
         Dim lresult As Integer
 
         For i As Integer = 0 To BatchItemsCount - 1
@@ -597,8 +584,6 @@ Public Class TerminalService
 
         TranPrms.reqMem.BatchItemsCount = BatchItemsCount.ToString
         TranPrms.reqMem.BatchItemsDetail = BatchDetails
-        checkText = TextResources.GetEmptyString()
-        checkText = String.Format(TextResources.getBatchCheckText(), BatchDetails.Length)
         lresult = TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
         ' Only a result equal to GetAnswer resets the counter. On any other result the pending
         ' lines stay, so a retry resends them. After a reset, the next AddProductItem call uses
@@ -675,8 +660,6 @@ Public Class TerminalService
         TranPrms.reqMem.BatchItemsCount = BatchItemsCount.ToString
         TranPrms.reqMem.BatchItemsDetail = BatchDetails
 
-        Dim checkText As String = TextResources.GetEmptyString()
-        checkText = String.Format(TextResources.getBatchCheckText(), BatchDetails.Length)
         Dim lresult As Integer = TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
         PosState.zno = CInt(TranPrms.rspMem.ZNum)
         PosState.fisno = CInt(TranPrms.rspMem.ReceiptNum)
@@ -705,8 +688,7 @@ Public Class TerminalService
         ltranParams.ReqTag = RequestTags.msgREQ_DoTran
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
-        Dim ProcessType = TextResources.GetTranByIdType()
-        ltranParams.reqMem.ProcessType = ProcessType
+        ltranParams.reqMem.ProcessType = TextResources.GetTranByIdType()
         ltranParams.reqMem.TranId = TranId
         ltranParams.reqMem.ItemName = TranPrms.reqMem.ItemName
 
@@ -723,8 +705,7 @@ Public Class TerminalService
         ltranParams.ReqTag = RequestTags.msgREQ_DoTran
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
-        Dim ProcessType = TextResources.GetRateTranType()
-        ltranParams.reqMem.ProcessType = ProcessType
+        ltranParams.reqMem.ProcessType = TextResources.GetRateTranType()
 
         ' The rate is sent in hundredths, padded to 6 characters. For example "18" gives 1800 and
         ' then "001800", and "7.5" gives "000750".
@@ -745,8 +726,7 @@ Public Class TerminalService
         ltranParams.ReqTag = RequestTags.msgREQ_DoTran
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
-        Dim ProcessType = TextResources.GetAmountTranType()
-        ltranParams.reqMem.ProcessType = ProcessType
+        ltranParams.reqMem.ProcessType = TextResources.GetAmountTranType()
 
         ' The amount is sent in hundredths as a 6-character string, for example "12.5" becomes
         ' "001250". Longer values are not cut.
@@ -764,8 +744,7 @@ Public Class TerminalService
         ltranParams.ReqTag = RequestTags.msgREQ_DoTran
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
-        Dim ProcessType = TextResources.GetAmountTranType()
-        ltranParams.reqMem.ProcessType = ProcessType
+        ltranParams.reqMem.ProcessType = TextResources.GetAmountTranType()
 
         ltranParams.reqMem.Amount = CStr(CDbl(Amount) * 100).PadLeft(6, "0")
         ltranParams.reqMem.ItemName = TranPrms.reqMem.ItemName
@@ -783,8 +762,7 @@ Public Class TerminalService
         ltranParams.ReqTag = RequestTags.msgREQ_DoTran
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
-        Dim ProcessType = TextResources.GetRateTranType()
-        ltranParams.reqMem.ProcessType = ProcessType
+        ltranParams.reqMem.ProcessType = TextResources.GetRateTranType()
 
         ltranParams.reqMem.Rate = CStr(CDbl(Rate) * 100).PadLeft(6, "0")
         ltranParams.reqMem.TranId = TranPrms.reqMem.TranId
@@ -1030,7 +1008,7 @@ Public Class TerminalService
         TranPrms.ReqTag = RequestTags.msgREQ_GetVatRates
         TranPrms.reqMem = New MessageData
         TranPrms.rspMem = New MessageData
-        Dim ret As Integer = TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
+        TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
         Dim Ret2 As String = TranPrms.rspMem.VatRates
 
         ' VatRates must hold at least 32 characters as eight 4-digit fields. Mid is 1-based, and
@@ -1049,7 +1027,7 @@ Public Class TerminalService
         ltranParams.ReqTag = RequestTags.msgREQ_GetVatRates
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
-        Dim ret As Integer = TransportClient.MasterProcessReq(ltranParams.ReqTag, ltranParams.reqMem, ltranParams.rspMem)
+        TransportClient.MasterProcessReq(ltranParams.ReqTag, ltranParams.reqMem, ltranParams.rspMem)
         Dim Ret2 As String = ltranParams.rspMem.VatRates
         Dim KdvList() As String = {Mid(Ret2, 1, 4), Mid(Ret2, 5, 4), Mid(Ret2, 9, 4), Mid(Ret2, 13, 4), Mid(Ret2, 17, 4), Mid(Ret2, 21, 4), Mid(Ret2, 25, 4), Mid(Ret2, 29, 4)}
         TranPrms.ReqTag = RequestTags.msgREQ_GetDepList
@@ -1057,9 +1035,7 @@ Public Class TerminalService
         TranPrms.rspMem = New MessageData
 
 
-        Dim u8BelgeNo As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
-
-        Dim r As Integer = TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
+        TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
 
 
         Dim returnval As String = TranPrms.rspMem.DepartmentInfo
@@ -1067,7 +1043,6 @@ Public Class TerminalService
         ' When DepartmentInfo is empty, Split returns one empty element, the loop does not run,
         ' and an empty string is returned.
         Dim depinfo As String() = returnval.Split(New String() {TextResources.GetDepartmentSeperator()}, StringSplitOptions.None)
-        returnval = TextResources.GetEmptyString()
         Dim bozstr As String = TextResources.GetEmptyString()
 
 
@@ -1148,11 +1123,9 @@ Public Class TerminalService
             ' again inside the lock because it may have dropped during the wait.
             SyncLock lockObj
                 If TransportClient.IsConnected() Then
-                    Dim ltranParamsHB As MessageData = Nothing
-                    Dim ltranParamsHB2 As MessageData = Nothing
                     ' The heartbeat is sent with Nothing for both the request and the response
                     ' message, and its return code is not examined.
-                    Dim return_code_HeartBeat As Integer = TransportClient.MasterProcessReq(RequestTags.msgREQ_HeartBeat, ltranParamsHB, ltranParamsHB2)
+                    TransportClient.MasterProcessReq(RequestTags.msgREQ_HeartBeat, Nothing, Nothing)
                 End If
             End SyncLock
         End While
@@ -1240,8 +1213,7 @@ Public Class TerminalService
     ''' string.
     ''' </summary>
     Public Function GetEmptyObject() As Object
-        Dim emptyValue As Object = Nothing
-        Return emptyValue
+        Return Nothing
     End Function
 
 

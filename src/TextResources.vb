@@ -110,9 +110,6 @@ Public Module TextResources
     Public Function GetReservedField() As String
         Return "RS="
     End Function
-    Public Function getBatchCheckText() As String
-        Return "Batch length: {0}"
-    End Function
 
     ' List separators.
     Public Function getVatSeperator() As String
