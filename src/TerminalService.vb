@@ -42,7 +42,7 @@ Public Class TerminalService
     ''' recent TranPrms request left there.
     ''' </summary>
     Dim TranPrms As RequestEnvelope = Nothing
-    Dim g_cancleToken As CancellationTokenSource
+    Dim g_cancelToken As CancellationTokenSource
     ''' <summary>
     ''' Pending product lines for SendProductBatch, filled by AddProductItem. urunlistesisatir
     ''' counts them and points at the next free slot.
@@ -196,8 +196,8 @@ Public Class TerminalService
         ' throw.
         ltranParams.reqMem.Amount = CDbl(Isk_Amount) * 100
 
-        Dim u8BelgeNo As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
-        Dim msg As Byte() = u8BelgeNo.GetBytes(ItemTitle)
+        Dim utf8 As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
+        Dim msg As Byte() = utf8.GetBytes(ItemTitle)
 
         ' ItemTitle goes out as its UTF-8 bytes, and the length given to byte2string counts bytes,
         ' not characters.
@@ -272,15 +272,15 @@ Public Class TerminalService
         Dim lresult As Integer = TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
 
         ' The heartbeat thread is started only on this branch and on the pairing branch below.
-        ' Each start creates a new CancellationTokenSource in g_cancleToken.
+        ' Each start creates a new CancellationTokenSource in g_cancelToken.
         If lresult = TextResources.GetOkcOK() Then
-            g_cancleToken = New System.Threading.CancellationTokenSource
-            Dim t As CancellationToken = g_cancleToken.Token
+            g_cancelToken = New System.Threading.CancellationTokenSource
+            Dim t As CancellationToken = g_cancelToken.Token
 
             t.Register(Sub() Console.WriteLine(TextResources.GetCancelRequestedText()))
 
             g_Thread = New System.Threading.Thread(New ThreadStart(Sub()
-                                                                       RunHeartbeatLoop(g_cancleToken.Token)
+                                                                       RunHeartbeatLoop(g_cancelToken.Token)
 
                                                                    End Sub))
             ' As a background thread it does not keep the process alive when the application
@@ -311,13 +311,13 @@ Public Class TerminalService
                 Return TextResources.GetRegistrationOkc()
             End If
 
-            g_cancleToken = New System.Threading.CancellationTokenSource
-            Dim t As CancellationToken = g_cancleToken.Token
+            g_cancelToken = New System.Threading.CancellationTokenSource
+            Dim t As CancellationToken = g_cancelToken.Token
 
             t.Register(Sub() Console.WriteLine(TextResources.GetCancelRequestedText()))
 
             g_Thread = New System.Threading.Thread(New ThreadStart(Sub()
-                                                                       RunHeartbeatLoop(g_cancleToken.Token)
+                                                                       RunHeartbeatLoop(g_cancelToken.Token)
 
                                                                    End Sub))
             g_Thread.IsBackground = True
@@ -457,8 +457,8 @@ Public Class TerminalService
         BatchDetails = If(BatchDetails Is Nothing, (TextResources.GetEmptyString()), BatchDetails)
         BatchDetails = BatchDetails & TextResources.getSeperatorBatchFields()
         BatchDetails = BatchDetails & TextResources.GetProductTextTag()
-        Dim u8BelgeNo As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
-        Dim msg As Byte() = u8BelgeNo.GetBytes(ProductText)
+        Dim utf8 As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
+        Dim msg As Byte() = utf8.GetBytes(ProductText)
 
         ' The product text is UTF-8 encoded first. The length passed to PosState.byte2string is
         ' the byte count, so a non-ASCII character counts as two or more bytes.
@@ -561,8 +561,8 @@ Public Class TerminalService
             BatchDetails = If(BatchDetails Is Nothing, (TextResources.GetEmptyString()), BatchDetails)
             BatchDetails = BatchDetails & TextResources.getSeperatorBatchFields()
             BatchDetails = BatchDetails & TextResources.GetProductTextTag()
-            Dim u8BelgeNo As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
-            Dim msg As Byte() = u8BelgeNo.GetBytes(urunlistesi(i).UrunAdi)
+            Dim utf8 As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
+            Dim msg As Byte() = utf8.GetBytes(urunlistesi(i).UrunAdi)
 
             BatchDetails = BatchDetails & PosState.byte2string(msg, msg.Length)
             BatchDetails = BatchDetails & TextResources.getSeperatorBatchFields()
@@ -637,8 +637,8 @@ Public Class TerminalService
         BatchDetails = BatchDetails & DepartmanId.PadLeft(2, "0")
         BatchDetails = BatchDetails & TextResources.getSeperatorBatchFields()
         BatchDetails = BatchDetails & TextResources.GetProductTextTag()
-        Dim u8BelgeNo As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
-        Dim msg As Byte() = u8BelgeNo.GetBytes(ProductText)
+        Dim utf8 As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
+        Dim msg As Byte() = utf8.GetBytes(ProductText)
 
         BatchDetails = BatchDetails & PosState.byte2string(msg, msg.Length)
         BatchDetails = BatchDetails & TextResources.getSeperatorBatchFields()
@@ -1009,14 +1009,14 @@ Public Class TerminalService
         TranPrms.reqMem = New MessageData
         TranPrms.rspMem = New MessageData
         TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
-        Dim Ret2 As String = TranPrms.rspMem.VatRates
+        Dim vatRates As String = TranPrms.rspMem.VatRates
 
         ' VatRates must hold at least 32 characters as eight 4-digit fields. Mid is 1-based, and
         ' CInt drops the leading zeros. For example "0001000800180020" followed by sixteen zeros
         ' gives 1, 8, 18, 20, 0, 0, 0, 0 joined by the VAT separator. A short or non-numeric field
         ' makes CInt throw.
-        Ret2 = CInt(Mid(Ret2, 1, 4)) & TextResources.getVatSeperator() & CInt(Mid(Ret2, 5, 4)) & TextResources.getVatSeperator() & CInt(Mid(Ret2, 9, 4)) & TextResources.getVatSeperator() & CInt(Mid(Ret2, 13, 4)) & TextResources.getVatSeperator() & CInt(Mid(Ret2, 17, 4)) & TextResources.getVatSeperator() & CInt(Mid(Ret2, 21, 4)) & TextResources.getVatSeperator() & CInt(Mid(Ret2, 25, 4)) & TextResources.getVatSeperator() & CInt(Mid(Ret2, 29, 4))
-        Return Ret2
+        vatRates = CInt(Mid(vatRates, 1, 4)) & TextResources.getVatSeperator() & CInt(Mid(vatRates, 5, 4)) & TextResources.getVatSeperator() & CInt(Mid(vatRates, 9, 4)) & TextResources.getVatSeperator() & CInt(Mid(vatRates, 13, 4)) & TextResources.getVatSeperator() & CInt(Mid(vatRates, 17, 4)) & TextResources.getVatSeperator() & CInt(Mid(vatRates, 21, 4)) & TextResources.getVatSeperator() & CInt(Mid(vatRates, 25, 4)) & TextResources.getVatSeperator() & CInt(Mid(vatRates, 29, 4))
+        Return vatRates
     End Function
     ''' <summary>
     ''' Reads the department list from the device into PosState.deps and returns it as a flat string
@@ -1028,8 +1028,8 @@ Public Class TerminalService
         ltranParams.reqMem = New MessageData
         ltranParams.rspMem = New MessageData
         TransportClient.MasterProcessReq(ltranParams.ReqTag, ltranParams.reqMem, ltranParams.rspMem)
-        Dim Ret2 As String = ltranParams.rspMem.VatRates
-        Dim KdvList() As String = {Mid(Ret2, 1, 4), Mid(Ret2, 5, 4), Mid(Ret2, 9, 4), Mid(Ret2, 13, 4), Mid(Ret2, 17, 4), Mid(Ret2, 21, 4), Mid(Ret2, 25, 4), Mid(Ret2, 29, 4)}
+        Dim vatRates As String = ltranParams.rspMem.VatRates
+        Dim KdvList() As String = {Mid(vatRates, 1, 4), Mid(vatRates, 5, 4), Mid(vatRates, 9, 4), Mid(vatRates, 13, 4), Mid(vatRates, 17, 4), Mid(vatRates, 21, 4), Mid(vatRates, 25, 4), Mid(vatRates, 29, 4)}
         TranPrms.ReqTag = RequestTags.msgREQ_GetDepList
         TranPrms.reqMem = New MessageData
         TranPrms.rspMem = New MessageData
@@ -1038,23 +1038,23 @@ Public Class TerminalService
         TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
 
 
-        Dim returnval As String = TranPrms.rspMem.DepartmentInfo
+        Dim departmentInfo As String = TranPrms.rspMem.DepartmentInfo
 
         ' When DepartmentInfo is empty, Split returns one empty element, the loop does not run,
         ' and an empty string is returned.
-        Dim depinfo As String() = returnval.Split(New String() {TextResources.GetDepartmentSeperator()}, StringSplitOptions.None)
-        Dim bozstr As String = TextResources.GetEmptyString()
+        Dim depinfo As String() = departmentInfo.Split(New String() {TextResources.GetDepartmentSeperator()}, StringSplitOptions.None)
+        Dim departmentList As String = TextResources.GetEmptyString()
 
 
         ' deps gets one slot per split piece. The loop below stops one piece early, so the text
         ' after the last separator is not parsed and the final slot keeps its default values.
         ReDim PosState.deps(depinfo.Length - 1)
         For i As Integer = 0 To depinfo.Length - 2
-            Dim OneUrun As String = depinfo(i)
+            Dim departmentRecord As String = depinfo(i)
 
             ' Each department record must split into at least four fields. Field 1 is the name and
             ' field 3 holds the VAT rate.
-            Dim tmp As String() = OneUrun.Split(New String() {TextResources.getByteSeperator()}, StringSplitOptions.None)
+            Dim tmp As String() = departmentRecord.Split(New String() {TextResources.getByteSeperator()}, StringSplitOptions.None)
 
 
             ' The rate is characters 2 to 4 of field 3, for example "0018" gives "018" and then
@@ -1071,12 +1071,12 @@ Public Class TerminalService
             ' The output per department is id, rate, name, limit and meal flag joined by the VAT
             ' separator, with each record ended by the product separator. The Boolean is written
             ' as "False".
-            bozstr += PosState.deps(i).kdvid & TextResources.getVatSeperator() & PosState.deps(i).kdvorani & TextResources.getVatSeperator() & PosState.deps(i).isim & TextResources.getVatSeperator() & PosState.deps(i).limit & TextResources.getVatSeperator() & PosState.deps(i).yemek & TextResources.GetUrunSeperator()
+            departmentList += PosState.deps(i).kdvid & TextResources.getVatSeperator() & PosState.deps(i).kdvorani & TextResources.getVatSeperator() & PosState.deps(i).isim & TextResources.getVatSeperator() & PosState.deps(i).limit & TextResources.getVatSeperator() & PosState.deps(i).yemek & TextResources.GetUrunSeperator()
         Next
-        Return bozstr
+        Return departmentList
     End Function
     Public Overrides Function SetDepartmentList(ByVal v As [String]) As String
-        Dim u8BelgeNo As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
+        Dim utf8 As System.Text.UTF8Encoding = New System.Text.UTF8Encoding
         Dim r As Integer
         ' Rows as LoadDepartments returns them: kdvid, kdvorani, isim, limit and yemek, each row
         ' ended by the product separator. The piece after the last separator is not a row.
@@ -1088,7 +1088,7 @@ Public Class TerminalService
             TranPrms.rspMem = New MessageData
             TranPrms.reqMem.DepartmentId = i + 1
             TranPrms.reqMem.VatGroup = tmp(0)
-            Dim msg As Byte() = u8BelgeNo.GetBytes(tmp(2))
+            Dim msg As Byte() = utf8.GetBytes(tmp(2))
             TranPrms.reqMem.ItemName = PosState.byte2string(msg, msg.Length)
             TranPrms.reqMem.DepLimitAmount = tmp(3)
             r = TransportClient.MasterProcessReq(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
