@@ -42,10 +42,10 @@ Partial Public Class EcrTerminal
         env.reqMem = Nothing
         env.rspMem = Nothing
         Dim utf8 As Encoding = New UTF8Encoding()
-        Dim XmlData As Byte() = utf8.GetBytes(veri)
+        Dim bytes As Byte() = utf8.GetBytes(veri)
         ' The length inserted through afn() is veri's character count, while kb receives UTF-8
         ' bytes, so "ğ" counts as 1 there but is 2 bytes.
-        env.reqMem.FreeText = EcrTexts.afm() + String.Format(EcrTexts.afn(), veri.Length) + EcrState.kb(XmlData, XmlData.Length)
+        env.reqMem.FreeText = EcrTexts.afm() + String.Format(EcrTexts.afn(), veri.Length) + EcrState.kb(bytes, bytes.Length)
         EcrState.sonuc = EcrNative.ck(env.ReqTag, env.reqMem, env.rspMem)
 
         Return EcrState.sonuc
@@ -58,8 +58,8 @@ Partial Public Class EcrTerminal
         env.reqMem = Nothing
         env.rspMem = Nothing
         Dim utf8 As Encoding = New UTF8Encoding()
-        Dim XmlData As Byte() = utf8.GetBytes(veri)
-        env.reqMem.FreeText = EcrTexts.afp() + EcrState.kb(XmlData, XmlData.Length)
+        Dim bytes As Byte() = utf8.GetBytes(veri)
+        env.reqMem.FreeText = EcrTexts.afp() + EcrState.kb(bytes, bytes.Length)
         EcrState.sonuc = EcrNative.ck(env.ReqTag, env.reqMem, env.rspMem)
 
         Return EcrState.sonuc
@@ -85,17 +85,10 @@ Partial Public Class EcrTerminal
         env.ReqTag = MessageTags.msgREQ_OpenDocument
         env.reqMem = Nothing
         env.rspMem = Nothing
-        Dim islater As String ' Document Status
-        Dim desenot As String ' Is there dispatch note
-        Dim isotset As String
-        islater = EcrTexts.afq()
-        desenot = EcrTexts.afr()
-        isotset = EcrTexts.afr()
-        env.reqMem.IsLaterOn = islater
-        env.reqMem.DispatchNote = desenot
-        env.reqMem.IsTakeComm = isotset
+        env.reqMem.IsLaterOn = EcrTexts.afq()
+        env.reqMem.DispatchNote = EcrTexts.afr()
+        env.reqMem.IsTakeComm = EcrTexts.afr()
         env.reqMem.ProcessType = EcrTexts.afr()
-        Dim utf8 As Encoding = New UTF8Encoding()
 
         EcrState.sonuc = EcrNative.ck(env.ReqTag, env.reqMem, env.rspMem)
 
@@ -204,9 +197,9 @@ Partial Public Class EcrTerminal
         env.reqMem.DocumentType = EcrTexts.afv()
         ' The amount is sent in hundredths, so "12.5" becomes "1250".
         env.reqMem.Amount = CStr(CDbl(tutar) * 100)
-        Dim xui As Encoding = New UTF8Encoding()
-        Dim XmlData As Byte() = xui.GetBytes(baslik)
-        env.reqMem.Title = EcrState.kb(XmlData, XmlData.Length)
+        Dim utf8 As Encoding = New UTF8Encoding()
+        Dim bytes As Byte() = utf8.GetBytes(baslik)
+        env.reqMem.Title = EcrState.kb(bytes, bytes.Length)
         env.reqMem.Vkn = vkn
 
         EcrState.sonuc = EcrNative.ck(env.ReqTag, env.reqMem, env.rspMem)
@@ -261,25 +254,23 @@ Partial Public Class EcrTerminal
             vkn = EcrTexts.zb()
         End If
 
-        Dim cssdViewDate As String
-        cssdViewDate = DateTime.Now.ToShortDateString()
         kod = -1
 
         Dim myComSettings As New PortConfig
-        Dim ADD As String = EcrTexts.kt()
+        Dim serverAddr As String = EcrTexts.kt()
 
         ' On serial the server address is kt(). On TCP the seri value serves both as the
         ' serial port name and as the server address.
         If vkn = EcrTexts.zb() Then
-            ADD = EcrTexts.kt()
+            serverAddr = EcrTexts.kt()
         Else
-            ADD = seri
+            serverAddr = seri
         End If
 
         myComSettings.strSerialPort = seri
-        myComSettings.strServerAddr = ADD
+        myComSettings.strServerAddr = serverAddr
         ' The TCP port is fixed at 41200.
-        myComSettings.iServerPort = Convert.ToInt32(41200)
+        myComSettings.iServerPort = 41200
 
         If vkn = EcrTexts.zb() Then
             kod = EcrNative.ck(PortType.RS232, myComSettings)
@@ -303,8 +294,8 @@ Partial Public Class EcrTerminal
             ' The heartbeat loop receives this token. Cancelling g_cancleToken ends the loop
             ' and runs the registered console callback.
             g_cancleToken = New CancellationTokenSource()
-            Dim mmm As CancellationToken = g_cancleToken.Token
-            mmm.Register(Sub() Console.WriteLine(EcrTexts.ahr()))
+            Dim token As CancellationToken = g_cancleToken.Token
+            token.Register(Sub() Console.WriteLine(EcrTexts.ahr()))
             g_Thread = New Thread(Sub() HeartbeatLoop(g_cancleToken.Token))
             ' As a background thread, the loop does not keep the process alive at exit.
             g_Thread.IsBackground = True
@@ -321,8 +312,8 @@ Partial Public Class EcrTerminal
             ' result is returned and starts no heartbeat.
             If EcrState.sonuc = EcrTexts.mr() Then
                 g_cancleToken = New CancellationTokenSource()
-                Dim mmm As CancellationToken = g_cancleToken.Token
-                mmm.Register(Sub() Console.WriteLine(EcrTexts.ahr()))
+                Dim token As CancellationToken = g_cancleToken.Token
+                token.Register(Sub() Console.WriteLine(EcrTexts.ahr()))
                 g_Thread = New Thread(Sub() HeartbeatLoop(g_cancleToken.Token))
                 g_Thread.IsBackground = True
                 g_Thread.Name = EcrTexts.aga()
@@ -366,8 +357,7 @@ Partial Public Class EcrTerminal
         env.ReqTag = MessageTags.msgREQ_DoTran
         env.reqMem = Nothing
         env.rspMem = Nothing
-        Dim Int_Islem_Turu As String = EcrTexts.agb()
-        env.reqMem.ProcessType = Int_Islem_Turu
+        env.reqMem.ProcessType = EcrTexts.agb()
         env.reqMem.TranId = EcrTexts.mr()
         env.reqMem.ItemName = TranPrms.reqMem.ItemName
         EcrState.sonuc = EcrNative.ck(env.ReqTag, env.reqMem, env.rspMem)
@@ -384,8 +374,7 @@ Partial Public Class EcrTerminal
         env.ReqTag = MessageTags.msgREQ_DoTran
         env.reqMem = Nothing
         env.rspMem = Nothing
-        Dim Int_Islem_Turu As String = EcrTexts.agd()
-        env.reqMem.ProcessType = Int_Islem_Turu
+        env.reqMem.ProcessType = EcrTexts.agd()
         env.reqMem.TranId = EcrTexts.mr()
         env.reqMem.ItemName = TranPrms.reqMem.ItemName
         EcrState.sonuc = EcrNative.ck(env.ReqTag, env.reqMem, env.rspMem)
@@ -457,9 +446,9 @@ Partial Public Class EcrTerminal
             batchData &= EcrTexts.kt()
             batchData &= EcrTexts.agf()
             batchData &= EcrTexts.agq()
-            Dim xui As Encoding = New UTF8Encoding()
-            Dim XmlData As Byte() = xui.GetBytes(urunadi)
-            batchData &= EcrState.kb(XmlData, XmlData.Length)
+            Dim utf8 As Encoding = New UTF8Encoding()
+            Dim bytes As Byte() = utf8.GetBytes(urunadi)
+            batchData &= EcrState.kb(bytes, bytes.Length)
             batchData &= EcrTexts.agf()
             batchData &= EcrTexts.agr()
             batchData &= EcrTexts.kt()
@@ -478,8 +467,6 @@ Partial Public Class EcrTerminal
             End If
             TranPrms.reqMem.BatchItemsCount = kk.ToString
             TranPrms.reqMem.BatchItemsDetail = batchData
-            Dim bastar As String = EcrTexts.kt()
-            bastar = String.Format(EcrTexts.agv(), batchData.Length)
 
             EcrState.sonuc = EcrNative.ck(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
 
@@ -514,7 +501,6 @@ Partial Public Class EcrTerminal
         Dim adet As Integer
         ' The item count sent is capped at 100, so 150 queued rows report 100.
         adet = If(urunlistesisatir > 100, 100, urunlistesisatir)
-        Dim bastar As String
         ' The loop walks the adet counted rows.
         Dim KK As Integer = adet - 1
         For i As Integer = 0 To KK
@@ -549,9 +535,9 @@ Partial Public Class EcrTerminal
             batchData &= EcrTexts.kt()
             batchData &= EcrTexts.agf()
             batchData &= EcrTexts.agq()
-            Dim xui As Encoding = New UTF8Encoding()
-            Dim XmlData As Byte() = xui.GetBytes(urunlistesi(i).UrunAdi)
-            batchData &= EcrState.kb(XmlData, XmlData.Length)
+            Dim utf8 As Encoding = New UTF8Encoding()
+            Dim bytes As Byte() = utf8.GetBytes(urunlistesi(i).UrunAdi)
+            batchData &= EcrState.kb(bytes, bytes.Length)
             batchData &= EcrTexts.agf()
             batchData &= EcrTexts.agr()
             batchData &= EcrTexts.kt()
@@ -572,8 +558,6 @@ Partial Public Class EcrTerminal
         End If
         TranPrms.reqMem.BatchItemsCount = adet.ToString
         TranPrms.reqMem.BatchItemsDetail = batchData
-        bastar = EcrTexts.kt()
-        bastar = String.Format(EcrTexts.agv(), batchData.Length)
 
         EcrState.sonuc = EcrNative.ck(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
         ' The counter is reset only when the result is mq(). On any other result the queued
@@ -624,9 +608,9 @@ Partial Public Class EcrTerminal
         batchData &= deptid.PadLeft(2, "0"c)
         batchData &= EcrTexts.agf()
         batchData &= EcrTexts.agq()
-        Dim xui As Encoding = New UTF8Encoding()
-        Dim XmlData As Byte() = xui.GetBytes(urunadi)
-        batchData &= EcrState.kb(XmlData, XmlData.Length)
+        Dim utf8 As Encoding = New UTF8Encoding()
+        Dim bytes As Byte() = utf8.GetBytes(urunadi)
+        batchData &= EcrState.kb(bytes, bytes.Length)
         batchData &= EcrTexts.agf()
         batchData &= EcrTexts.agr()
         batchData &= EcrTexts.kt()
@@ -644,8 +628,6 @@ Partial Public Class EcrTerminal
         End If
         TranPrms.reqMem.BatchItemsCount = kk.ToString
         TranPrms.reqMem.BatchItemsDetail = batchData
-        Dim bastar As String = EcrTexts.kt()
-        bastar = String.Format(EcrTexts.agv(), batchData.Length)
 
         EcrState.sonuc = EcrNative.ck(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
 
@@ -683,8 +665,7 @@ Partial Public Class EcrTerminal
         env.ReqTag = MessageTags.msgREQ_DoTran
         env.reqMem = Nothing
         env.rspMem = Nothing
-        Dim Int_Islem_Turu As String = EcrTexts.agw()
-        env.reqMem.ProcessType = Int_Islem_Turu
+        env.reqMem.ProcessType = EcrTexts.agw()
         env.reqMem.TranId = barkod
 
         env.reqMem.ItemName = TranPrms.reqMem.ItemName
@@ -702,9 +683,8 @@ Partial Public Class EcrTerminal
         env.ReqTag = MessageTags.msgREQ_DoTran
         env.reqMem = Nothing
         env.rspMem = Nothing
-        Dim Int_Islem_Turu As String = EcrTexts.agx()
 
-        env.reqMem.ProcessType = Int_Islem_Turu
+        env.reqMem.ProcessType = EcrTexts.agx()
         ' The rate is sent in hundredths and padded to 6 digits, so "10" becomes "001000".
         ' TranId and ItemName come from whatever TranPrms last held.
         env.reqMem.Rate = CStr(CDbl(indirimorani) * 100).PadLeft(6, "0"c)
@@ -723,9 +703,8 @@ Partial Public Class EcrTerminal
         env.ReqTag = MessageTags.msgREQ_DoTran
         env.reqMem = Nothing
         env.rspMem = Nothing
-        Dim Int_Islem_Turu As String = EcrTexts.agy()
 
-        env.reqMem.ProcessType = Int_Islem_Turu
+        env.reqMem.ProcessType = EcrTexts.agy()
         ' The amount is sent in hundredths and padded to 6 digits, so "1.5" becomes "000150".
         ' TranId and ItemName come from TranPrms.
         env.reqMem.Amount = CStr(CDbl(indirimunitfiyati) * 100).PadLeft(6, "0"c)
@@ -744,8 +723,7 @@ Partial Public Class EcrTerminal
         env.ReqTag = MessageTags.msgREQ_DoTran
         env.reqMem = Nothing
         env.rspMem = Nothing
-        Dim Int_Islem_Turu As String = EcrTexts.agy()
-        env.reqMem.ProcessType = Int_Islem_Turu
+        env.reqMem.ProcessType = EcrTexts.agy()
         env.reqMem.Amount = CStr(CDbl(artirimunitfiyati) * 100).PadLeft(6, "0"c)
         env.reqMem.ItemName = TranPrms.reqMem.ItemName
         env.reqMem.TranId = TranPrms.reqMem.TranId
@@ -762,9 +740,8 @@ Partial Public Class EcrTerminal
         env.ReqTag = MessageTags.msgREQ_DoTran
         env.reqMem = Nothing
         env.rspMem = Nothing
-        Dim Int_Islem_Turu As String = EcrTexts.agx()
 
-        env.reqMem.ProcessType = Int_Islem_Turu
+        env.reqMem.ProcessType = EcrTexts.agx()
         env.reqMem.Rate = CStr(CDbl(artirimoran) * 100).PadLeft(6, "0"c)
         env.reqMem.TranId = TranPrms.reqMem.TranId
         env.reqMem.ItemName = TranPrms.reqMem.ItemName
@@ -972,8 +949,6 @@ Partial Public Class EcrTerminal
         ' The amount is sent in hundredths, so "25.50" becomes "2550". CDbl follows the
         ' current culture and throws on non-numeric text.
         env.reqMem.Amount = CStr(CDbl(odemetoplam) * 100)
-
-        env.reqMem.Amount = CStr(CDbl(odemetoplam) * 100)
         If karttipi = EcrTexts.ahb() Then
             env.reqMem.PaymentType = EcrTexts.afr()
         ElseIf karttipi = EcrTexts.ahc() Then
@@ -1087,33 +1062,31 @@ Partial Public Class EcrTerminal
         TranPrms.ReqTag = MessageTags.msgREQ_GetDepList
         TranPrms.reqMem = Nothing
         TranPrms.rspMem = Nothing
-        Dim utf8 As Encoding = New UTF8Encoding()
 
         EcrState.sonuc = EcrNative.ck(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
 
         EcrState.sonuc = CStr(DecodeText(TranPrms.rspMem.DepartmentInfo))
 
-        Dim ErrorList() As String = EcrState.sonuc.Split(New String() {EcrTexts.ahf()}, StringSplitOptions.None)
+        Dim depRecords() As String = EcrState.sonuc.Split(New String() {EcrTexts.ahf()}, StringSplitOptions.None)
         EcrState.sonuc = EcrTexts.kt()
         Dim deps As String = EcrTexts.kt()
-        ReDim EcrState.deps(ErrorList.Length - 1)
+        ReDim EcrState.deps(depRecords.Length - 1)
         ' The piece after the final ahf() separator is skipped, so the department text is
         ' expected to end with that separator. EcrState.deps is still sized to every piece,
         ' which leaves its last slot at default values.
-        For i As Integer = 0 To ErrorList.Length - 2
-            Dim sas As String = ErrorList(i)
-            Dim FullError() As String = sas.Split(New String() {EcrTexts.yh()}, StringSplitOptions.None)
+        For i As Integer = 0 To depRecords.Length - 2
+            Dim depRecord As String = depRecords(i)
+            Dim fields() As String = depRecord.Split(New String() {EcrTexts.yh()}, StringSplitOptions.None)
             ' Characters 2 to 4 of the fourth field carry the VAT rate, so "018" there gives
             ' 18. CInt throws when those characters are not numeric.
-            EcrState.deps(i).kdvorani = CInt(Mid(FullError(3), 2, 3))
-            Dim deneme As String = CStr(CInt(Mid(FullError(3), 2, 3)))
-            Dim oran As Integer = CInt(Val(Mid(FullError(3), 2, 3)))
+            EcrState.deps(i).kdvorani = CInt(Mid(fields(3), 2, 3))
+            Dim oran As Integer = CInt(Val(Mid(fields(3), 2, 3)))
 
             ' vats holds strings and oran is an Integer, so the comparison converts implicitly
             ' and "18" matches 18. FindIndex gives -1 when no VAT slot has this rate;
             ' otherwise the index is 0-based, which is the form SetDepartmentList adds 1 to.
             EcrState.deps(i).kdvid = Array.FindIndex(vats, Function(s) s = oran)
-            EcrState.deps(i).isim = FullError(1)
+            EcrState.deps(i).isim = fields(1)
             ' Limit and meal flag are fixed values here and are not read from the device.
             EcrState.deps(i).limit = 10000
             EcrState.deps(i).yemek = False
@@ -1136,18 +1109,18 @@ Partial Public Class EcrTerminal
 
         Dim i As Integer = 0
         For i = 0 To splitn.Length - 2
-            Dim sas As String = splitn(i)
-            Dim FullError() As String = sas.Split("|"c)
+            Dim depRecord As String = splitn(i)
+            Dim fields() As String = depRecord.Split("|"c)
             ' Departments are numbered from 1 in row order.
             TranPrms.reqMem.DepartmentId = CStr(i + 1)
             ' The VAT index is 0-based in the input and 1-based on the device, so "0" becomes
             ' "1".
-            TranPrms.reqMem.VatGroup = CStr(CDbl(FullError(0)) + 1)
-            Dim xui As Encoding = New UTF8Encoding()
-            Dim XmlData As Byte() = xui.GetBytes(FullError(2))
-            TranPrms.reqMem.ItemName = EcrState.kb(XmlData, XmlData.Length)
+            TranPrms.reqMem.VatGroup = CStr(CDbl(fields(0)) + 1)
+            Dim utf8 As Encoding = New UTF8Encoding()
+            Dim bytes As Byte() = utf8.GetBytes(fields(2))
+            TranPrms.reqMem.ItemName = EcrState.kb(bytes, bytes.Length)
             TranPrms.reqMem.Amount = CStr(1)
-            TranPrms.reqMem.DepLimitAmount = FullError(3)
+            TranPrms.reqMem.DepLimitAmount = fields(3)
             ' Each row's result overwrites the last one, so only the final row's result is
             ' returned.
             EcrState.sonuc = EcrNative.ck(TranPrms.ReqTag, TranPrms.reqMem, TranPrms.rspMem)
@@ -1160,10 +1133,10 @@ Partial Public Class EcrTerminal
     ''' token once a second for 60 seconds, so a disconnect or a cancel ends the loop within
     ''' about a second, while a heartbeat goes out only once every 60 seconds.
     ''' </summary>
-    Public Sub HeartbeatLoop(ByVal Cancle As CancellationToken)
-        While Not Cancle.IsCancellationRequested
+    Public Sub HeartbeatLoop(ByVal cancelToken As CancellationToken)
+        While Not cancelToken.IsCancellationRequested
             For i As Integer = 0 To 59
-                If Not EcrNative.cn() Or Cancle.IsCancellationRequested Then
+                If Not EcrNative.cn() Or cancelToken.IsCancellationRequested Then
                     Return
                 End If
                 System.Threading.Thread.Sleep(1000)
@@ -1177,7 +1150,7 @@ Partial Public Class EcrTerminal
                     Dim rspMsg As EcrMessage = Nothing
                     ' The result code is not inspected, so a failed heartbeat neither stops
                     ' the loop nor is reported.
-                    Dim kod As Integer = EcrNative.ck(MessageTags.msgREQ_HeartBeat, reqMsg, rspMsg)
+                    EcrNative.ck(MessageTags.msgREQ_HeartBeat, reqMsg, rspMsg)
                 End If
             End SyncLock
         End While
@@ -1284,12 +1257,12 @@ Partial Public Class EcrTerminal
         env.ReqTag = MessageTags.msgREQ_SetHeader
         env.reqMem = Nothing
         env.rspMem = Nothing
-        Dim XmlDataBase64 As String = lokasyonsayisi & EcrTexts.ahh() & logo & EcrTexts.ahh() & logopozisyonu & EcrTexts.ahh() & sonikramesaj & EcrTexts.ahh() & logikramesaj & EcrTexts.ahh() & sirketsayisi & EcrTexts.ahi() & sirketadi & EcrTexts.ahh() & sirketadreslogo & EcrTexts.ahh() & ter & EcrTexts.ahh()
+        Dim headerText As String = lokasyonsayisi & EcrTexts.ahh() & logo & EcrTexts.ahh() & logopozisyonu & EcrTexts.ahh() & sonikramesaj & EcrTexts.ahh() & logikramesaj & EcrTexts.ahh() & sirketsayisi & EcrTexts.ahi() & sirketadi & EcrTexts.ahh() & sirketadreslogo & EcrTexts.ahh() & ter & EcrTexts.ahh()
         Dim utf8 As Encoding = New UTF8Encoding()
 
-        Dim XmlData As Byte() = utf8.GetBytes(XmlDataBase64)
-        XmlDataBase64 = EcrState.kb(XmlData, XmlData.Length)
-        env.reqMem.HeaderText = XmlDataBase64
+        Dim bytes As Byte() = utf8.GetBytes(headerText)
+        headerText = EcrState.kb(bytes, bytes.Length)
+        env.reqMem.HeaderText = headerText
         EcrState.sonuc = EcrNative.ck(env.ReqTag, env.reqMem, env.rspMem)
         Return EcrState.sonuc
     End Function
